@@ -295,7 +295,7 @@ next2:
         Return rltHdivs
     End Function
     '获取下一个Div
-    Function getNextDiv(ByVal FI As Integer, ByVal name As String) As Hdiv
+    Overloads Function getNextDiv(ByVal FI As Integer, ByVal name As String) As Hdiv
         ' Only the first opening tag at or after FI is tried, so the result is that element or
         ' Nothing, never a later one.
         Dim i As Integer, i2 As Integer

@@ -47,6 +47,28 @@ Module webFunction
     End Function
 
     ''' <summary>
+    ''' The body of readWeb_T: every link of the site's pop.htm goes into webAddrs, its text to the
+    ''' bottom bar. A page that can't be read, or has no link, leaves both as they are.
+    ''' </summary>
+    Public Sub getPop()
+        Dim htm As String = readWeb(htmAddr & "pop.htm")
+        If htm = "" Then Exit Sub
+        Dim hstrs() As Hstr = New htmReadData(htm).getHstrs(0, -1, "href")
+        If hstrs Is Nothing Then Exit Sub
+        Dim addrs(), texts() As String
+        For Each h As Hstr In hstrs
+            If h.divName = "a" And h.otherAttr <> "" Then
+                addrs = strAddToStrs(h.otherAttr, addrs)
+                texts = strAddToStrs(h.str, texts)
+            End If
+        Next
+        If addrs Is Nothing Then Exit Sub
+        webAddrs = addrs
+        ' Runs off the UI thread, so the bar is filled on its own thread.
+        BottomBar.Invoke(New MethodInvoker(Sub() BottomBar.setLinks(texts)))
+    End Sub
+
+    ''' <summary>
     ''' Any download failure gives Nothing, not an empty array, so callers must test for Nothing.
     ''' </summary>
     Public Function readWebBytes(ByVal URL As String) As Byte()
