@@ -11,8 +11,8 @@ Public Class StartTests
                 Assert.Same(myMainForm, minBT.Parent)
                 Assert.Same(myMainForm, closeBT.Parent)
                 Assert.Equal(New Size(19, 19), closeBT.Size)
-                Assert.True(selectLanguagePanel.Visible)
-                Assert.Equal("请选择转换与被转换的类型。", barText())
+                Assert.True(panelAtStart)
+                Assert.Equal("请选择转换与被转换的类型。", barAtStart)
             End Sub)
     End Sub
 

@@ -10,6 +10,8 @@ Imports System.Threading
 ''' </summary>
 Module UI
     Dim loopThread As Thread
+    ' What the choice panel and the bottom bar showed once the program had started.
+    Public modeAtStart As proMode, panelAtStart As Boolean, barAtStart As String
 
     Sub run(ByVal steps As Action)
         If loopThread Is Nothing Then
@@ -17,6 +19,9 @@ Module UI
             loopThread = New Thread(Sub()
                                         Randomize()
                                         loadMainForm()
+                                        modeAtStart = getProMode()
+                                        panelAtStart = selectLanguagePanel.Visible
+                                        barAtStart = barText()
                                         ready.Set()
                                         Application.Run()
                                     End Sub)
@@ -85,14 +90,18 @@ Module UI
 
     ''' <summary>
     ''' Closes any open conversion as closeProBT does after its question, then clicks the options
-    ''' given and OK.
+    ''' given on the choice panel.
     ''' </summary>
-    Sub open(ByVal ParamArray options() As BLobj)
+    Sub choose(ByVal ParamArray options() As BLobj)
         closePro()
         selectLanguagePanel.Show()
         For Each o As BLobj In options
             click(o.Controls(0))
         Next
+    End Sub
+
+    Sub open(ByVal ParamArray options() As BLobj)
+        choose(options)
         click(OKBT)
     End Sub
 
