@@ -32,9 +32,10 @@ Public Class RHandNY
         hc = hc & "根刚之至只但单从中文"
         hc = hc & "期奇莫对第今临另别解"
         hc = hc & "再能成将讲说回摆拜排"
-        hc = hc & "连河光广外里离上"
+        hc = hc & "连河光广外里离下"
         ' All three tables hold 128 chars, and rndOffset and rndIndex cap at 127, so any drawn
-        ' index is valid in each.
+        ' index is valid in each. The head char is looked up by findHardIndex, so no char of
+        ' hardChars stands twice.
         hardChars = hc
 
         cc = "周没一美系像想度行右"
@@ -132,7 +133,7 @@ Public Class RHandNY
         offsetBs = keyToKeyBytes(K)
         s = getRoffsetStr(s, offsetBs)
         iindex = index + 1
-        If iindex = 256 Then iindex = 0
+        If iindex = checkChars.Length Then iindex = 0
         ' A check char one past the head index is what makeNoKeyR reports as needing a key.
         ii = checkChars(iindex)
         s = insertChar(s, ii, endindex)
@@ -376,7 +377,7 @@ Public Class RHandNY
         ' A keyed string's check char sits one past the head index.
         checkindex -= 1
         If checkindex = -1 Then
-            checkindex = 255
+            checkindex = checkChars.Length - 1
         End If
 
         If hardindex <> checkindex Then
@@ -424,7 +425,7 @@ Public Class RHandNY
         If hardindex = checkindex Then
         Else
             checkindex -= 1
-            If checkindex = 256 Then checkindex = 0
+            If checkindex = -1 Then checkindex = checkChars.Length - 1
             If hardindex = checkindex Then
                 RaiseEvent NtoRerr(Me, "该文字字符串需要钥匙才能转换。")
                 Return ""
