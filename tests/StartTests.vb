@@ -42,4 +42,13 @@ Public Class StartTests
                 myMainForm.WindowState = FormWindowState.Normal
             End Sub)
     End Sub
+
+    ''' <summary>
+    ''' Yes runs End, which would end the test run, so only No is given.
+    ''' </summary>
+    <Fact>
+    Sub closeAsksFirst()
+        Assert.Equal({"你确定要关闭鸟语？"}, answering(Sub() click(closeBT), "No"))
+        run(Sub() Assert.True(myMainForm.Visible))
+    End Sub
 End Class
