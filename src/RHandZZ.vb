@@ -26,8 +26,8 @@ Public Class RHandZZ
             Next
         Next
 
-        ' Nothing as a Char is U+0000, which skips the border.
-        If borderChar <> Nothing Then ccs = addCharBorder(ccs, borderChar)
+        ' Nothing as a Char is U+0000, which skips the border, as do no rows.
+        If borderChar <> Nothing And ccs.Length > 0 Then ccs = addCharBorder(ccs, borderChar)
         For i = 0 To ccs.Length - 1
             r2 = New String(ccs(i))
             outStr = outStr & r2 & vbCr & vbLf

@@ -153,10 +153,12 @@ next1:
                                 End If
                             Next
                             _Hdiv = getHDiv(New Hdata(start(i), strs(i)), "")
-                            _Hstr.divName = _Hdiv.getDivName
-                            _Hstr.idName = _Hdiv.getDivAttr("id")
-                            _Hstr.className = _Hdiv.getDivAttr("class")
-                            If otherAttr <> "" Then _Hstr.otherAttr = _Hdiv.getDivAttr(otherAttr)
+                            If _Hdiv IsNot Nothing Then
+                                _Hstr.divName = _Hdiv.getDivName
+                                _Hstr.idName = _Hdiv.getDivAttr("id")
+                                _Hstr.className = _Hdiv.getDivAttr("class")
+                                If otherAttr <> "" Then _Hstr.otherAttr = _Hdiv.getDivAttr(otherAttr)
+                            End If
                             rltHstr = HstrAddToHstrs(_Hstr, rltHstr)
                             GoTo next2
                         Else
@@ -219,19 +221,19 @@ next2:
         Else
             Bi2 = BI
         End If
-        ' There is room for 1024 text runs, so the range must not hold more.
-        _Hdata = New Hdata(1023) {}
+        _Hdata = New Hdata() {}
         BIed = False
         For i = FI To Bi2
             If htm(i) = ">" Then
                 BIed = True
                 Bi1 = i
             ElseIf htm(i) = "<" And BIed = True Then
+                ' htmStrToViewStr gives Nothing for an empty run, which = "" also matches.
                 str = htmStrToViewStr(myTrim(str))
-                If str.Length = 0 Then
+                If str = "" Then
                     BIed = False
                 Else
-                    _Hdata(i2) = New Hdata(Bi1, str)
+                    _Hdata = HdataAddToHdatas(New Hdata(Bi1, str), _Hdata)
                     str = ""
                     i2 = i2 + 1
                     BIed = False
@@ -267,7 +269,7 @@ next2:
         End If
         _Hdivs = New Hdiv() {}
         Do While Not zz_FI >= zz_BI
-            _Hdiv = getNextDiv(zz_FI, "", control)
+            _Hdiv = getNextDiv(zz_FI, name, control)
             If _Hdiv Is Nothing Then Exit Do
             zz_FI = _Hdiv.BI + 1
             _Hdivs = hdivAddToHdivs(_Hdiv, _Hdivs)
@@ -458,9 +460,9 @@ Overbreak:
         Dim i As Integer, i2 As Integer
         Dim Divi As Hdata
         Dim str As String
-        For i = FI To htm.Length - 1
-            If htm(FI) = "<" And htm(FI + 1) <> "/" Then
-                i2 = i - 1
+        For i = FI To htm.Length - 2
+            If htm(i) = "<" And htm(i + 1) <> "/" Then
+                i2 = i + 1
                 GoTo Overbreak
             End If
         Next
@@ -725,7 +727,7 @@ overbreak2:
                     ' match. For example, "aa" in "aaaa" is found at 0 and 2. toBI ends on the
                     ' last match's BI, and the result is Nothing when there is no match.
                     FI = i + str.Length
-                    If FI < FI2 Then GoTo Nextfor
+                    If FI <= FI2 Then GoTo Nextfor Else Exit Do
                 End If
 overbreak:
             Next
@@ -1089,8 +1091,9 @@ overbreak:
         Dim n As Integer
         Dim tem As Integer
         i2 = Hdatas.Length - 1
+        If i2 < 0 Then Return rlts
         Do
-            tem = 0
+            tem = -1
             For i = 0 To Hdatas.Length - 1
                 If Hdatas(i) IsNot Nothing Then
                     If Hdatas(i).FI > tem Then

@@ -10,6 +10,7 @@ Public Class RuleTests
         Assert.Equal("a· ·b·c" & vbCrLf & "d······" & vbCrLf, zz.RtoZ("a bc" & vbCrLf & vbCrLf & " d" & vbLf, "·"c, Nothing))
         Assert.Equal("", zz.RtoZ("d" & vbLf & New String("字"c, 21), "·"c, "#"c))
         Assert.Equal({"每行的文字不能多于20个"}, errs)
+        Assert.True(zz.RtoZ(vbCrLf & " " & vbLf, "·"c, "#"c) = "")
     End Sub
 
     <Fact>
@@ -40,6 +41,8 @@ Public Class RuleTests
         Assert.Equal(2, hs.Length)
         Assert.Equal({"hello", "div", "top", "bar"}, {hs(0).str, hs(0).divName, hs(0).idName, hs(0).className})
         Assert.Equal({"one", "a", "http://x/1.htm"}, {hs(1).str, hs(1).divName, hs(1).otherAttr})
+        Dim br() As Hstr = New htmReadData("<p>a<br>b</p>").getHstrs(0)
+        Assert.Equal({"a", "b"}, {br(0).str, br(1).str})
     End Sub
 
     <Fact>
@@ -47,6 +50,16 @@ Public Class RuleTests
         Dim d As Hdiv = New htmReadData("x<div><div>a</div>b</div>c").getHDiv("d", "div")
         Assert.Equal({"<div>", "<div>a</div>b", "</div>"}, {d.hard, d.str, d.tail})
         Assert.Equal(1, d.FI)
+        Dim page As New htmReadData("x <p>a</p>")
+        Assert.Equal("a", page.getHDiv(0, "").str)
+        Assert.Equal("a", page.getHDiv(2, "").str)
+    End Sub
+
+    <Fact>
+    Sub pageSearchesFindNothingOrMoreThanAThousandRuns()
+        Dim page As New htmReadData(String.Concat(Enumerable.Repeat("<b>x</b>", 1025)))
+        Assert.Empty(page.findHdatas({"y", "z"}, 0))
+        Assert.Equal(1025, page.getViewStrDivs(0).Length)
     End Sub
 
     <Fact>
