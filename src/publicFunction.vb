@@ -5,26 +5,29 @@ Module publicFunction
     Public serverLoginPort As Integer
 
 
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Long) As Long
+    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Integer
     Public Declare Function GetDC Lib "user32" (ByVal hwnd As Integer) As Integer
     Public Declare Function SelectObject Lib "gdi32" (ByVal hdc As Integer, ByVal hObject As Integer) As Integer
     Public Declare Function BitBlt Lib "gdi32" (ByVal hDestDC As Integer, ByVal x As Integer, ByVal y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hSrcDC As Integer, ByVal xSrc As Integer, ByVal ySrc As Integer, ByVal dwRop As Integer) As Integer
     Public Declare Function CreateCompatibleBitmap Lib "gdi32" (ByVal hdc As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer) As Integer
     Public Declare Function CreateDC Lib "gdi32" Alias "CreateDCA" (ByVal lpDriverName As String, ByVal lpDeviceName As String, ByVal lpOutput As String, ByRef lpInitData As Integer) As Integer
     Public Declare Function CreateCompatibleDC Lib "gdi32" (ByVal hdc As Integer) As Integer
+    Public Declare Function DeleteDC Lib "gdi32" (ByVal hdc As Integer) As Integer
+    Public Declare Function DeleteObject Lib "gdi32" (ByVal hObject As Integer) As Integer
 
 
-    Public Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByVal lpstrCommand As String, ByVal lpstrRetumString As String, ByVal uReturnLength As Long, ByVal hwndCallback As Long) As Long
+    Public Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByVal lpstrCommand As String, ByVal lpstrRetumString As String, ByVal uReturnLength As Integer, ByVal hwndCallback As Integer) As Integer
 
     ''' <summary>
-    ''' Builds an RTF fragment, not a whole document. Backslashes are doubled before control words
-    ''' are added so those stay unescaped. Black (0,0,0) adds no colour table; R=255 wraps the text
-    ''' as {\colortbl;\red255\green0\blue0;}\cf1 text\cf0 . Str puts a space before non-negative
-    ''' numbers, hence Trim.
+    ''' Builds an RTF fragment, not a whole document. Backslashes and braces are escaped before
+    ''' control words are added so those stay unescaped. Black (0,0,0) adds no colour table; R=255
+    ''' wraps the text as {\colortbl;\red255\green0\blue0;}\cf1 text\cf0 . Str puts a space before
+    ''' non-negative numbers, hence Trim.
     ''' </summary>
     Public Function txtToRtf(ByVal txt As String, Optional ByVal bold As Boolean = False, Optional ByVal R As Byte = 0, Optional ByVal G As Byte = 0, Optional ByVal B As Byte = 0) As String
         txtToRtf = txt
         txtToRtf = txtToRtf.Replace("\", "\\")
+        txtToRtf = txtToRtf.Replace("{", "\{").Replace("}", "\}")
         txtToRtf = txtToRtf.Replace(vbCrLf, "\par ")
         If bold Then txtToRtf = "\b " & txtToRtf & "\b0"
         If R = 0 And G = 0 And B = 0 Then
@@ -38,7 +41,7 @@ Module publicFunction
         Dim AddStr As Boolean = True
         For index = 0 To htm.Length - 1
             If htm(index) = "<" Then AddStr = False
-            If htm(index) = "<" Then AddStr = True
+            If htm(index) = ">" Then AddStr = True : Continue For
             If AddStr Then goRemoveHtmDivStr += htm(index)
         Next
         removeHtmDivStr = goRemoveHtmDivStr
@@ -714,7 +717,7 @@ Module publicFunction
         Return System.Text.Encoding.Default.GetBytes(str)
     End Function
     Public Function BytesToStr(ByVal bytes() As Byte) As String
-        If bytes.Length = 0 And bytes(0) = 0 Then Return ""
+        If bytes.Length = 1 AndAlso bytes(0) = 0 Then Return ""
         Return System.Text.Encoding.Default.GetString(bytes)
     End Function
     ''' <summary>
@@ -814,11 +817,10 @@ Module publicFunction
         Dim index As Integer
         Dim goStr As String = ""
         For index = 0 To ACSIIlength - 1
+            goStr += text(index)
             If System.Text.Encoding.Default.GetByteCount(goStr) > ACSIIlength Then
                 goStr = Mid(goStr, 1, goStr.Length - 1)
                 Exit For
-            Else
-                goStr += text(index)
             End If
         Next
         Return goStr
@@ -967,7 +969,7 @@ getTrimStr:
         cgSave.FileName() = DefaultFileName '设定初始文件名
         cgSave.Filter() = FormatShortName.ToUpper & " (*." & FormatShortName.ToLower & ")|*." & FormatShortName.ToLower
         cgSave.Title() = FormatLongName
-        cgSave.ShowDialog()
+        If cgSave.ShowDialog() <> DialogResult.OK Then Exit Function
         If cgSave.FileName() = Nothing Then Exit Function
         If cgSave.FileName = "" Then Exit Function
         Return cgSave.FileName()
@@ -983,7 +985,7 @@ getTrimStr:
         cgOpen.FileName() = DefaultFileName '设定初始文件名
         cgOpen.Filter() = FormatShortName.ToUpper & " (*." & FormatShortName.ToLower & ")|*." & FormatShortName.ToLower
         cgOpen.Title() = FormatLongName
-        cgOpen.ShowDialog()
+        If cgOpen.ShowDialog() <> DialogResult.OK Then Exit Function
         If cgOpen.FileName() = Nothing Then Exit Function
         If cgOpen.FileName = "" Then Exit Function
         ' Returns "" when the name matches no existing file. This starts a new Dir search,
@@ -1218,7 +1220,7 @@ getTrimStr:
             If dateBytes1(4) > dateBytes2(4) Then Return True Else Return False
         End If
 
-        If dateBytes1(5) >= dateBytes2(5) Then Return True Else Return False
+        If dateBytes1(4) >= dateBytes2(4) Then Return True Else Return False
 
     End Function
 
@@ -1595,7 +1597,7 @@ Startcstep:
         Dim w As Integer = sf.Width + left + right '水平宽 
         Dim h As Integer '垂直高
         If textHeight = -1 Then h = sf.Height + top + bottom Else : h = textHeight
-        If w < 1 And h < 1 Then Return Nothing
+        If w < 1 Or h < 1 Then Return Nothing
         Dim bmp As New Bitmap(w, h)
         Dim g2 As Graphics = Graphics.FromImage(bmp)
         With g2
@@ -1617,7 +1619,7 @@ Startcstep:
         Dim w As Integer = sf.Width + left + right '水平宽 
         Dim h As Integer '垂直高
         If textHeight = -1 Then h = sf.Height + top + bottom Else : h = textHeight
-        If w < 1 And h < 1 Then Return Nothing
+        If w < 1 Or h < 1 Then Return Nothing
         Dim bmp As New Bitmap(w, h)
         Dim g2 As Graphics = Graphics.FromImage(bmp)
         With g2
@@ -1678,6 +1680,7 @@ Startcstep:
         Dim bit As New Bitmap(image.Width, image.Height)
         Dim g As Graphics = Graphics.FromImage(bit)
         g.DrawImage(image, 0, 0)
+        g.Dispose()
         Return bit
     End Function
     ''' <summary>
@@ -1695,7 +1698,12 @@ Startcstep:
         SelectObject(CDC.ToInt32, MPT.ToInt32)
 
         BitBlt(CDC.ToInt32, 0, 0, w, h, MDC.ToInt32, 0, 0, &HCC0020) '&HCC0020等于13369376（十进制），它的意义是(SC)
-        Return Image.FromHbitmap(MPT)
+        ' FromHbitmap copies the bitmap, so the GDI objects are freed before returning.
+        Dim bmp As Bitmap = Image.FromHbitmap(MPT)
+        DeleteDC(CDC.ToInt32)
+        DeleteObject(MPT.ToInt32)
+        DeleteDC(MDC.ToInt32)
+        Return bmp
     End Function
 
     ''' <summary>

@@ -135,9 +135,9 @@ Module webFunction
         If htm = "" Then Return ""
         Dim str As String = htm
         str = str.Replace("<br />", vbLf)
-        ' Splitting on both '&' and '#' turns "&#39;" into an empty piece followed by "39;...".
-        ' Empty and short pieces are skipped below.
-        Dim s() As String = str.Split(New Char() {"&"c, "#"c})
+        ' Splitting on "&#" puts each numeric reference at the head of a piece, as "39;...". Any
+        ' other piece gets its "&#" back below.
+        Dim s() As String = str.Split(New String() {"&#"}, StringSplitOptions.None)
         If s.Length = 1 Then
             Return str
         End If
@@ -146,9 +146,11 @@ Module webFunction
         Dim tempstr As String
         For i = 1 To s.Length - 1
             If s(i) = "" Then
+                s(i) = "&#"
                 Continue For
             End If
             If s(i).Length < 3 Then
+                s(i) = "&#" & s(i)
                 Continue For
             End If
             tempstr = s(i)(0) & s(i)(1) & s(i)(2)
@@ -157,11 +159,11 @@ Module webFunction
             ElseIf tempstr = "47;" Then
                 s(i) = "/" & Mid(s(i), 4)
             Else
-                MsgBox("发现")
+                s(i) = "&#" & s(i)
             End If
         Next
 
-        Return strsTostr(s, "")
+        Return String.Join("", s)
     End Function
     ''' <summary>
     ''' An entity name is looked up only if ';' appears within the 8 characters after '&amp;'.

@@ -63,6 +63,37 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Sub markupHelpersDropOnlyTheMarkup()
+        Dim shown = answering(Sub()
+                                  Assert.Equal("a b", removeHtmDivStr("<p>a <b>b</b></p>"))
+                                  Assert.Equal("it's 1/2 & #3 &amp; &#65; &#x", htmToStrBak("it&#39;s 1&#47;2 & #3 &amp; &#65; &#x"))
+                              End Sub)
+        Assert.Empty(shown)
+    End Sub
+
+    <Fact>
+    Sub byteTextAndDateHelpersKeepTheirBounds()
+        Assert.Equal("", BytesToStr(strToBytes("")))
+        Assert.Equal("", BytesToStr(New Byte() {}))
+        Assert.Equal("ab", cutStringFromACSIIlength("ab汉字", 3))
+        Dim d As Date = New Date(2013, 5, 6, 7, 8, 0)
+        Assert.True(compDateBytes(getDateBytes(d), getDateBytes(d)))
+    End Sub
+
+    <Fact>
+    Sub cancelledFileDialogsGiveNoName()
+        Dim name As String = "cancelled.txt", saved As String = "", opened As String = ""
+        IO.File.WriteAllText(name, "")
+        Dim shown = answering(Sub()
+                                  saved = FileSaveWin(name, "txt", "save")
+                                  opened = FileOpenWin(name, "txt", "open")
+                              End Sub, "Cancel", "Cancel")
+        Assert.Equal(2, shown.Count)
+        Assert.Null(saved)
+        Assert.Null(opened)
+    End Sub
+
+    <Fact>
     Sub hstrBytesKeepAllFiveFields()
         Dim h As New Hstr With {.str = "文字", .divName = "a", .idName = "i", .otherAttr = "http://x/"}
         Dim r As New Hstr(h.toBytes())
