@@ -85,7 +85,7 @@ Public Class RHandNY
     ''' returns "" without an event; only a putCowChars failure raises NtoRerr.
     ''' </summary>
     Public Function RtoN(ByVal R As String, ByVal K As String, ByVal banChars() As Char) As String
-        Dim n As String = String.Copy(myTrim(R))
+        Dim n As String = myTrim(R)
         Dim ccs() As cowChar = getCowChars(n)
 
         If K Is Nothing Or K = "" Then
@@ -117,9 +117,9 @@ Public Class RHandNY
     ''' head and tail are reused, and makeKeyR undoes these steps in reverse.
     ''' </summary>
     Private Function makeKeyN(ByVal m As String, ByVal K As String, ByVal banChars() As Char) As String
-        Dim i, ii As Char, index As Integer, iindex As Object
+        Dim i, ii As Char, index As Integer, iindex As Integer
         Dim endi As Char, endindex As Integer, offsetBs() As Byte
-        Dim s As String, nindex As Integer
+        Dim s As String
         Try
             s = makeNoKeyN(m, Nothing)
         Catch ex As Exception
@@ -137,9 +137,8 @@ Public Class RHandNY
         ' A check char one past the head index is what makeNoKeyR reports as needing a key.
         ii = checkChars(iindex)
         s = insertChar(s, ii, endindex)
-        nindex = findHardIndex(i)
 
-        s = reRtoNorder(s, nindex)
+        s = reRtoNorder(s, index)
         Return i & s & endi
     End Function
     ''' <summary>
@@ -148,7 +147,7 @@ Public Class RHandNY
     ''' </summary>
     Private Function makeNoKeyN(ByVal m As String, ByVal banChars() As Char) As String
         Dim i, ii As Char, index As Integer, iindex As Integer
-        Dim endi As Char, endindex As Integer, offsetBs() As Byte
+        Dim endi As Char
 
         index = rndOffset()
         i = hardChars(index)
@@ -170,14 +169,11 @@ Public Class RHandNY
     ''' position, which Val reads as 0. Example: "A" is 65, Str gives " 65", bytes {1, 7, 6}.
     ''' </summary>
     Private Function charToKeyBytes(ByVal c As Char) As Byte()
-        Dim s As String, temp() As Byte, n As Integer, a As Integer
-        Dim ia As Integer
-        ia = Asc(c)
-        s = Str(ia)
+        Dim s As String, temp() As Byte, a As Integer
+        s = Str(Asc(c))
         ReDim temp(s.Length - 1)
         For a = 0 To s.Length - 1
-            n = Val(s(a)) + 1
-            temp(a) = CByte(n)
+            temp(a) = CByte(Val(s(a)) + 1)
         Next
         Return temp
     End Function
@@ -188,12 +184,12 @@ Public Class RHandNY
     Public Function reRtoNorder(ByVal s As String, ByVal offset As Integer) As String
         '可以移回去
         Dim keyBs() As Byte
-        Dim offsetBs() As Byte, i As Integer
+        Dim i As Integer
         keyBs = offsetBytes(offset)
         Dim ss() As String
         Dim r As String
         ss = SplitStr(s, keyBs.Length)
-        Dim ai, j As Integer, a As Integer
+        Dim j As Integer
         Dim ts As String
         For i = 0 To ss.Length - 1
             If ss(i).Length < keyBs.Length Then
@@ -287,7 +283,7 @@ Public Class RHandNY
     ''' out. The length is the sum of all lengths, so every slot is filled.
     ''' </summary>
     Public Function keyBytessToKeyBytes(ByVal keyBytess()() As Byte) As Byte()
-        Dim i, ii As Integer, length As Integer, maxlength As Integer
+        Dim i As Integer, length As Integer, maxlength As Integer
         For i = 0 To keyBytess.Length - 1
             If keyBytess(i).Length > maxlength Then maxlength = keyBytess(i).Length
             length += keyBytess(i).Length
@@ -316,9 +312,8 @@ Public Class RHandNY
     ''' Any exception in the decoders is reported as NtoRerr.
     ''' </summary>
     Public Function NtoR(ByVal N As String, ByVal K As String)
-        Dim s As String = String.Copy(myTrim(N)), i As Integer = s.Length
+        Dim s As String = myTrim(N)
         Dim ccs() As cowChar = getCowChars(s)
-        i = s.Length
         Dim newstr As String = ""
         If K Is Nothing Or K = "" Then
             Try
@@ -366,7 +361,7 @@ Public Class RHandNY
             RaiseEvent NtoRerr(Me, "转换失败！可能该文字字符串不是鸟语或不完整，或者钥匙错误。。")
             Return ""
         End If
-        Dim a As Char, b As Integer
+        Dim a As Char
         a = str(endindex)
         checkindex = findCheckIndex(a)
         If checkindex = -1 Then
@@ -401,7 +396,7 @@ Public Class RHandNY
         Dim hardindex, checkindex, endindex As Integer
         hardI = m(0)
         EndI = m(m.Length - 1)
-        Dim offsets, str As String
+        Dim str As String
         hardindex = findHardIndex(hardI)
         If hardindex = -1 Then
             RaiseEvent NtoRerr(Me, "转换失败！可能该文字字符串不是鸟语或不完整，或者钥匙错误。。")
@@ -414,7 +409,7 @@ Public Class RHandNY
             RaiseEvent NtoRerr(Me, "转换失败！可能该文字字符串不是鸟语或不完整，或者钥匙错误。。")
             Return ""
         End If
-        Dim a As Char, b As Integer
+        Dim a As Char
         a = str(endindex)
         checkindex = findCheckIndex(a)
         If checkindex = -1 Then
@@ -435,9 +430,7 @@ Public Class RHandNY
             End If
         End If
         str = removeChar(str, endindex)
-        offsets = getNoffsetStr(str, hardindex)
-
-        Return offsets
+        Return getNoffsetStr(str, hardindex)
     End Function
     ''' <summary>
     ''' An escape pair uses one key byte, matching the encoder's one byte per source char. A lone
@@ -474,7 +467,6 @@ Public Class RHandNY
     End Function
     Private Function OffsetNchar(ByVal c As Char, ByVal offset As Integer) As String
         Dim ii As Integer, i As Char
-        Dim index As Integer
         Select Case c
             Case " "c, ControlChars.Lf, ControlChars.Cr, ControlChars.Tab
                 Return c
@@ -490,7 +482,7 @@ Public Class RHandNY
     ''' </summary>
     Public Function reNtoRorder(ByVal s As String, ByVal offset As Integer)
         Dim keyBs() As Byte
-        Dim offsetBs() As Byte, i As Integer
+        Dim i As Integer
         keyBs = offsetBytes(offset)
         Dim ss() As String
         Dim r As String

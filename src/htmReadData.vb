@@ -383,7 +383,7 @@ Overbreak:
         If Lt Is Nothing Then
             Return Nothing
         Else
-            Dim i As Integer, i2 As Integer
+            Dim i As Integer
             Dim control As String
             For i = Lt.BI + 1 To Hdata.BI
                 If htm(i) = " " Or htm(i) = ">" Then
@@ -601,7 +601,7 @@ Overbreak:
         ' it through the end of the suffix. A match with no quote between FI and it is passed
         ' over. The result is "" when nothing is found.
         Dim i As Integer, i2 As Integer
-        Dim _Lnk, n_Lnk As Integer
+        Dim n_Lnk As Integer
         toBI = FI
         If BI = -1 Then
             BI = htm.Length - 1
@@ -787,7 +787,7 @@ overbreak:
         toBI = FI
         ' Forward search with no end bound other than the string. toBI is set to the match's
         ' BI when a match is found, and is left at FI otherwise.
-        Dim i, i2, Bi2, FI2 As Integer
+        Dim i, i2 As Integer
         Dim _Hdata As Hdata
         For i = FI To htm.Length - 1
             If str(0) = htm(i) Then
@@ -808,7 +808,7 @@ overbreak:
         toBI = BI
         ' Backward search. The first start tried is BI - str.Length, so a match must end
         ' before BI. toBI stays at BI.
-        Dim i, i2, Bi2, FI2 As Integer
+        Dim i, i2 As Integer
         Dim _Hdata As Hdata
         For i = BI - str.Length To 0 Step -1
             If str(0) = htm(i) Then
@@ -1047,7 +1047,7 @@ overbreak:
     ''' </summary>
     Function delHdataFromHdatas(ByVal hdatas() As Hdata, ByVal index As Integer) As Hdata()
         If hdatas.Length = 1 Then Return New Hdata() {}
-        Dim i, i2 As Integer
+        Dim i As Integer
         Dim _Hdatas() As Hdata
         _Hdatas = New Hdata(hdatas.Length - 2) {}
         If index = 0 Then

@@ -197,10 +197,10 @@ Module publicFunction
         If b = 0 Then Return Bin
         Dim cb As Byte
         Dim index As Byte = 8
-        Dim DivBool As Object = b
-        Do While DivBool > 0
-            cb = DivBool Mod 2
-            DivBool = DivBool \ 2
+        Dim quotient As Integer = b
+        Do While quotient > 0
+            cb = quotient Mod 2
+            quotient = quotient \ 2
             index = index - 1
             Bin(index) = cb
         Loop
@@ -225,10 +225,10 @@ Module publicFunction
         If b = 0 Then Return Bin
         Dim cb As Byte
         Dim index As Byte = 2
-        Dim DivBool As Object = b
-        Do While DivBool > 0
-            cb = DivBool Mod 16
-            DivBool = DivBool \ 16
+        Dim quotient As Integer = b
+        Do While quotient > 0
+            cb = quotient Mod 16
+            quotient = quotient \ 16
             index = index - 1
             Bin(index) = cb
         Loop
@@ -744,8 +744,7 @@ Module publicFunction
         Next
     End Function
     Public Function maxCharLengthStr(ByVal str As String, ByVal charLength As Integer) As String
-        Dim ncharLength As Integer = str.Length
-        If ncharLength <= charLength Then Return str
+        If str.Length <= charLength Then Return str
         Return Mid(str, 1, charLength)
     End Function
     ''' <summary>
@@ -920,7 +919,7 @@ getTrimStr:
     ''' </summary>
     Public Function myTrim2(ByVal str As String) As String
         Dim strs As String() = str.Split(vbLf)
-        Dim index, AllLength As Integer
+        Dim index As Integer
         Dim strx As String
         For index = 0 To strs.Length - 1
             strs(index) = myTrim(strs(index))
@@ -931,7 +930,6 @@ getTrimStr:
     End Function
     Public Function myTrim3(ByVal str As String) As String
         Dim index As Integer
-        Dim goMyTrim3Str As String
         If str Is Nothing Then Return Nothing
         Dim strs As String() = str.Split(vbLf)
         For index = 0 To strs.Length - 1
@@ -1162,29 +1160,29 @@ getTrimStr:
         Dim dnow As Date = Date.Now.AddMinutes(AddMinute)
         Dim bs(4) As Byte
         bs(0) = Val(Mid(dnow.Year.ToString, 3))
-        bs(1) = Val(dnow.Month.ToString)
-        bs(2) = Val(dnow.Day.ToString)
-        bs(3) = Val(dnow.Hour.ToString)
-        bs(4) = Val(dnow.Minute.ToString)
+        bs(1) = dnow.Month
+        bs(2) = dnow.Day
+        bs(3) = dnow.Hour
+        bs(4) = dnow.Minute
         Return bs
     End Function
     Public Function getDateBytes() As Byte()
         Dim dnow As Date = Date.Now
         Dim bs(4) As Byte
         bs(0) = Val(Mid(dnow.Year.ToString, 3))
-        bs(1) = Val(dnow.Month.ToString)
-        bs(2) = Val(dnow.Day.ToString)
-        bs(3) = Val(dnow.Hour.ToString)
-        bs(4) = Val(dnow.Minute.ToString)
+        bs(1) = dnow.Month
+        bs(2) = dnow.Day
+        bs(3) = dnow.Hour
+        bs(4) = dnow.Minute
         Return bs
     End Function
     Public Function getDateBytes(ByVal d As Date) As Byte()
         Dim bs(4) As Byte
         bs(0) = Val(Mid(d.Year.ToString, 3))
-        bs(1) = Val(d.Month.ToString)
-        bs(2) = Val(d.Day.ToString)
-        bs(3) = Val(d.Hour.ToString)
-        bs(4) = Val(d.Minute.ToString)
+        bs(1) = d.Month
+        bs(2) = d.Day
+        bs(3) = d.Hour
+        bs(4) = d.Minute
         Return bs
     End Function
     ''' <summary>
@@ -1269,8 +1267,8 @@ getTrimStr:
         End If
 
         If todayDateBytes(2) < 3 Then
-            Dim todayDate As Date = New Date(Int(todayDateBytes(0)), Int(todayDateBytes(1)), Int(todayDateBytes(2)))
-            Dim dayDate As Date = New Date(Int(DateBytes(0)), Int(DateBytes(1)), Int(DateBytes(2)))
+            Dim todayDate As Date = New Date(todayDateBytes(0), todayDateBytes(1), todayDateBytes(2))
+            Dim dayDate As Date = New Date(DateBytes(0), DateBytes(1), DateBytes(2))
             Dim d As Integer = DateDiff(DateInterval.Day, dayDate, todayDate)
             If d = 1 Then Return "昨天"
             If d = 2 Then Return "前天"
@@ -1384,7 +1382,6 @@ getTrimStr:
             Next
 
             Dim bs() As Byte
-            Dim index2x As Integer
             For index2 = 0 To arrays.Length - 1
                 If summaryArray(index2) Then
                 Else
@@ -1411,7 +1408,7 @@ getTrimStr:
     ''' </summary>
     Public Function compBytes(ByVal bytes1 As Byte(), ByVal bytes2 As Byte()) As Byte()
         Dim length As Integer = bytes1.Length
-        Dim index As Object, bytes As Byte()
+        Dim index As Integer, bytes As Byte()
         If bytes1.Length > bytes2.Length Then
             length = bytes2.Length
             bytes = bytes2
@@ -1433,7 +1430,6 @@ getTrimStr:
     ''' </summary>
     Public Function PutRndBytes(ByVal bs() As Byte, ByVal putLength As Byte) As Byte()
         Dim removeRepeatIntArray(putLength - 1), getByteArray(putLength - 1) As Byte
-        Dim intP As Integer = 0
         removeRepeatIntArray(0) = (bs.Length - 1) * Rnd()
         If putLength = 1 Then
             Dim bytes(0) As Byte
@@ -1468,7 +1464,6 @@ Startcstep:
         If points.Length = 0 Then Return Nothing
         If points.Length = 1 Then Return points
         Dim removeRepeatIntArray(putLength - 1) As Byte, getPointArray(putLength - 1) As Point
-        Dim intP As Integer = 0
         removeRepeatIntArray(0) = (points.Length - 1) * Rnd()
         If putLength = 1 Then
             Dim getPoints(0) As Point
@@ -1713,8 +1708,7 @@ Startcstep:
         Dim index As Integer
         For index = path.Length - 1 To 0 Step -1
             If path(index) = "\" Then
-                Dim goPath As String = Mid(path, 1, index + 1)
-                TrimPath = goPath
+                TrimPath = Mid(path, 1, index + 1)
                 Exit For
             End If
         Next
@@ -1750,7 +1744,7 @@ Startcstep:
     Public Function whiteBytessToBytes(ByVal bytess()() As Byte) As Byte()
         Dim memory As New IO.MemoryStream()
 
-        Dim index, length As Integer
+        Dim index As Integer
 
         Dim bs() As Byte = intToBytes_3B(bytess.Length)
 
@@ -1780,7 +1774,7 @@ Startcstep:
     ''' </summary>
     Public Sub whiteBytessFile(ByVal file As String, ByVal bytess()() As Byte)
         Dim fm As New IO.FileStream(file, IO.FileMode.Create)
-        Dim index, length As Integer
+        Dim index As Integer
 
         Dim bs() As Byte = intToBytes_3B(bytess.Length)
 
@@ -1859,7 +1853,7 @@ Startcstep:
     ''' continues the last Dir(pattern) call, so no other Dir search may start while this loop runs.
     ''' </summary>
     Public Function dirs(ByVal path As String, Optional ByVal findTxt As String = "") As String()
-        Dim stra, strb As String
+        Dim strb As String
         Dim listArr() As String = {}
         strb = Dir(path & findTxt)
         Do While strb <> ""

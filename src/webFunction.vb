@@ -12,8 +12,7 @@ Module webFunction
     ''' </summary>
     Public Function URLtoStr(ByVal u As String) As String
         Dim a As Byte() = HttpUtility.UrlDecodeToBytes(u)
-        Dim result As String = System.Text.Encoding.Default.GetString(a)
-        Return result
+        Return System.Text.Encoding.Default.GetString(a)
     End Function
 
     ''' <summary>
@@ -22,8 +21,7 @@ Module webFunction
     ''' </summary>
     Public Function strToURL(ByVal s As String) As String
         Dim a As Byte() = System.Text.Encoding.Default.GetBytes(s)
-        Dim result As String = HttpUtility.UrlEncode(a)
-        Return result
+        Return HttpUtility.UrlEncode(a)
     End Function
 
     ''' <summary>
@@ -173,7 +171,7 @@ Module webFunction
     Public Function htmStrToViewStr(ByVal htmStr As String) As String
         If htmStr Is Nothing Then Return Nothing
         Dim i As Integer, rcstr As String
-        Dim tequ As String, returnStr As String
+        Dim returnStr As String
         For i = 0 To htmStr.Length - 1
             If htmStr(i) = "&" Then
                 rcstr = ""
@@ -194,8 +192,7 @@ OK:
                 If rcstr = "" Then
                     Continue For
                 End If
-                tequ = rcstr
-                Select Case tequ
+                Select Case rcstr
                     Case "nbsp", "ensp", "emsp"  'nbsp为国际空格，emsp为中文空格
                         returnStr = returnStr & " "
                     Case "lt"
