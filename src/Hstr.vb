@@ -71,7 +71,7 @@ Public Class Hdiv
     ''' </summary>
     Public Function getDivAttr(ByVal attr As String) As String
         Dim i As Integer
-        Dim mystr As String, cY As String, attrend As Integer
+        Dim mystr As String, quote As String, attrend As Integer
         For i = 0 To hard.Length - 1
             Select Case hard(i)
                 Case " "c, ">"c, ControlChars.Cr, ControlChars.Lf, ControlChars.Tab
@@ -94,10 +94,10 @@ attrFound:
         For i = attrend + 1 To hard.Length - 1
             Select Case hard(i)
                 Case Chr(34), Chr(39)
-                    If cY = "" Then
-                        cY = hard(i)
+                    If quote = "" Then
+                        quote = hard(i)
                     Else
-                        If hard(i) = cY Then
+                        If hard(i) = quote Then
                             Return Trim(mystr)
                         End If
                     End If

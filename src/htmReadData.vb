@@ -24,7 +24,7 @@ Public Class htmReadData
         ' dropped, and a ">" outside a tag is dropped too. Runs that trim to nothing are
         ' skipped, and the result is Nothing when no run is found.
         Dim i As Integer
-        Dim BIed As Boolean
+        Dim inTag As Boolean
         Dim Bi2 As Integer
         Dim strs() As String
         Dim str As String
@@ -35,19 +35,19 @@ Public Class htmReadData
         End If
         strs = New String() {}
         str = ""
-        BIed = False
+        inTag = False
         For i = FI To Bi2
             Select Case htm(i)
                 Case "<"
-                    BIed = True
+                    inTag = True
                     If myTrim(str) <> "" Then strs = strAddToStrs(str, strs)
                     str = ""
                     Continue For
                 Case ">"
-                    BIed = False
+                    inTag = False
                     Continue For
             End Select
-            If BIed = False Then
+            If inTag = False Then
                 str = str & htm(i)
             End If
         Next
@@ -71,7 +71,7 @@ Public Class htmReadData
         Dim i As Integer
         Dim i2 As Integer
         Dim i3 As Integer
-        Dim BIed As Boolean
+        Dim inTag As Boolean
         Dim Bi2 As Integer
         Dim str As String
         Dim strs() As String
@@ -86,11 +86,11 @@ Public Class htmReadData
         start = New Integer() {}
         strBIs = New Integer() {}
         str = ""
-        BIed = False
+        inTag = False
         For i = FI To Bi2
             Select Case htm(i)
                 Case "<"
-                    BIed = True
+                    inTag = True
                     If myTrim(str) <> "" Then
                         strs = strAddToStrs(str, strs)
                         ' A run's end is the character before "<" and its start is i -
@@ -102,10 +102,10 @@ Public Class htmReadData
                     str = ""
                     Continue For
                 Case ">"
-                    BIed = False
+                    inTag = False
                     Continue For
             End Select
-            If BIed = False Then
+            If inTag = False Then
                 str = str & htm(i)
             End If
         Next
@@ -212,7 +212,7 @@ next2:
         ' it is not returned.
         Dim i As Integer, i2 As Integer
         Dim _Hdata() As Hdata
-        Dim BIed As Boolean
+        Dim inText As Boolean
         Dim Bi2 As Integer
         Dim str As String
         Dim Bi1 As Integer
@@ -222,24 +222,24 @@ next2:
             Bi2 = BI
         End If
         _Hdata = New Hdata() {}
-        BIed = False
+        inText = False
         For i = FI To Bi2
             If htm(i) = ">" Then
-                BIed = True
+                inText = True
                 Bi1 = i
-            ElseIf htm(i) = "<" And BIed = True Then
+            ElseIf htm(i) = "<" And inText = True Then
                 ' htmStrToViewStr gives Nothing for an empty run, which = "" also matches.
                 str = htmStrToViewStr(myTrim(str))
                 If str = "" Then
-                    BIed = False
+                    inText = False
                 Else
                     _Hdata = HdataAddToHdatas(New Hdata(Bi1, str), _Hdata)
                     str = ""
                     i2 = i2 + 1
-                    BIed = False
+                    inText = False
                 End If
             Else
-                If BIed = True Then str = str & htm(i)
+                If inText = True Then str = str & htm(i)
             End If
         Next
         If i2 = 0 Then
@@ -628,12 +628,12 @@ Overbreak:
         Return ""
     End Function
     '获取两个符号之间的字符
-    Function getBcenStr(ByVal Fc As Char, ByVal Bc As Char, ByVal FI As Integer, Optional ByVal BI As Integer = -1) As String
+    Function getBetweenStr(ByVal Fc As Char, ByVal Bc As Char, ByVal FI As Integer, Optional ByVal BI As Integer = -1) As String
         ' Returns the text strictly between the first Fc at or after FI and the next Bc after
         ' it. Example: "a(bc)d" gives "bc". The result is "" when the two are adjacent and
         ' Nothing when either is missing. toBI ends on Bc.
         Dim i As Integer
-        Dim _Fruit As Integer
+        Dim _F As Integer
         Dim rltStr As String
 
         toBI = FI
@@ -642,15 +642,15 @@ Overbreak:
         End If
         For i = FI To BI
             If htm(i) = Fc Then
-                _Fruit = i + 1
+                _F = i + 1
                 GoTo overbreak
             End If
         Next
         Return Nothing
 overbreak:
-        For i = _Fruit To BI
+        For i = _F To BI
             If htm(i) = Bc Then
-                rltStr = Mid(htm, _Fruit + 1, i - _Fruit)
+                rltStr = Mid(htm, _F + 1, i - _F)
                 toBI = i
                 Return rltStr
             End If
@@ -659,7 +659,7 @@ overbreak:
     End Function
     '获取两个符号之间的字符
     Function findStr(ByVal Fchar As Char, ByVal Bchar As Char, ByVal FI As Integer, Optional ByVal BI As Integer = -1) As String
-        ' Gives the same text as getBcenStr, but without touching toBI, and with "" instead of
+        ' Gives the same text as getBetweenStr, but without touching toBI, and with "" instead of
         ' Nothing when a character is missing.
         Dim i As Integer
         Dim _F As Integer
@@ -971,51 +971,51 @@ overbreak:
     ''' copies. The argument array is left as it was.
     ''' </summary>
     Function HdataAddToHdatas(ByVal Hdata As Hdata, ByVal Hdatas() As Hdata) As Hdata()
-        Dim Aheat() As Hdata
+        Dim newHdatas() As Hdata
         Dim i As Integer
         If Hdatas.Length = 0 Then
             Dim tem(0) As Hdata
             tem(0) = Hdata
             Return tem
         Else
-            Aheat = New Hdata(Hdatas.Length) {}
+            newHdatas = New Hdata(Hdatas.Length) {}
             For i = 0 To Hdatas.Length - 1
-                Aheat(i) = Hdatas(i)
+                newHdatas(i) = Hdatas(i)
             Next
-            Aheat(Aheat.Length - 1) = Hdata
-            Return Aheat
+            newHdatas(newHdatas.Length - 1) = Hdata
+            Return newHdatas
         End If
     End Function
     Function HstrAddToHstrs(ByVal Hstr As Hstr, ByVal Hstrs() As Hstr) As Hstr()
-        Dim Aheat() As Hstr
+        Dim newHstrs() As Hstr
         Dim i As Integer
         If Hstrs.Length = 0 Then
             Dim tem(0) As Hstr
             tem(0) = Hstr
             Return tem
         Else
-            Aheat = New Hstr(Hstrs.Length) {}
+            newHstrs = New Hstr(Hstrs.Length) {}
             For i = 0 To Hstrs.Length - 1
-                Aheat(i) = Hstrs(i)
+                newHstrs(i) = Hstrs(i)
             Next
-            Aheat(Aheat.Length - 1) = Hstr
-            Return Aheat
+            newHstrs(newHstrs.Length - 1) = Hstr
+            Return newHstrs
         End If
     End Function
     Function hdivAddToHdivs(ByVal Hdiv As Hdiv, ByVal Hdivs() As Hdiv) As Hdiv()
-        Dim Aheat() As Hdiv
+        Dim newHdivs() As Hdiv
         Dim i As Integer
         If Hdivs.Length = 0 Then
             Dim tem(0) As Hdiv
             tem(0) = Hdiv
             Return tem
         Else
-            Aheat = New Hdiv(Hdivs.Length) {}
+            newHdivs = New Hdiv(Hdivs.Length) {}
             For i = 0 To Hdivs.Length - 1
-                Aheat(i) = Hdivs(i)
+                newHdivs(i) = Hdivs(i)
             Next
-            Aheat(Aheat.Length - 1) = hdiv
-            Return Aheat
+            newHdivs(newHdivs.Length - 1) = hdiv
+            Return newHdivs
         End If
     End Function
     '合并数组
@@ -1074,12 +1074,12 @@ overbreak:
     ''' </summary>
     Function delHdataBacks(ByVal hdatas() As Hdata, ByVal Index As Integer) As Hdata()
         Dim i As Integer
-        Dim Overtem() As Hdata
-        Overtem = New Hdata(Index - 1) {}
-        For i = 0 To Overtem.Length - 1
-            Overtem(i) = hdatas(i)
+        Dim kept() As Hdata
+        kept = New Hdata(Index - 1) {}
+        For i = 0 To kept.Length - 1
+            kept(i) = hdatas(i)
         Next
-        Return Overtem
+        Return kept
     End Function
     ''' <summary>
     ''' Selection sort by FI that fills the result from the last slot down. The argument is
@@ -1113,7 +1113,7 @@ overbreak:
     ''' Encoding.Default is the system ANSI code page on .NET Framework, so characters outside
     ''' it are not kept as written. FileMode.Create replaces an existing file.
     ''' </summary>
-    Sub whiteFile(ByVal file As String)
+    Sub writeFile(ByVal file As String)
         Dim FS As New System.IO.FileStream(file, System.IO.FileMode.Create)
         Dim wh() As Byte = Encoding.Default.GetBytes(htm)
         FS.Write(wh, 0, wh.Length)
