@@ -39,20 +39,20 @@ Public Class RHandZZ
     ''' All rows share one length, so css(0) sets the width.
     ''' </summary>
     Private Function addCharBorder(ByVal css()() As Char, ByVal borderChar As Char) As Char()()
-        Dim ccs(css.Length - 1 + 2)() As Char, length As Integer, twochars() As Char, a As Integer
+        Dim ccs(css.Length - 1 + 2)() As Char, length As Integer, borderedRow() As Char, a As Integer
 
         length = css(0).Length + 2
         ccs(0) = makeStrByChar(borderChar, length)
         ccs(ccs.Length - 1) = makeStrByChar(borderChar, length)
 
         For i As Integer = 0 To css.Length - 1
-            ReDim twochars(length - 1)
-            twochars(0) = borderChar
-            twochars(twochars.Length - 1) = borderChar
+            ReDim borderedRow(length - 1)
+            borderedRow(0) = borderChar
+            borderedRow(borderedRow.Length - 1) = borderChar
             For a = 0 To css(i).Length - 1
-                twochars(a + 1) = css(i)(a)
+                borderedRow(a + 1) = css(i)(a)
             Next
-            ccs(i + 1) = twochars
+            ccs(i + 1) = borderedRow
         Next
 
         Return ccs

@@ -39,16 +39,16 @@ Module openPP
     Public Function readPicFile(ByVal fileName As String, ByVal passwd As String) As imagePic()
         If fileName = "" Then Exit Function
         If Dir(fileName) = "" Then Exit Function
-        Dim currentproPpassword As String
+        Dim currentProPassword As String
         Dim proInfolength As Integer
         Dim proInfo As String
         Dim picCount As Integer
         Dim picMan() As bytePic
-        Dim imagepicfilf() As imagePic
-        currentproPpassword = getProPassword(fileName)
+        Dim imagePics() As imagePic
+        currentProPassword = getProPassword(fileName)
         ' A file with no stored password opens with any passwd.
-        If currentproPpassword <> "" Then
-            If currentproPpassword <> passwd Then
+        If currentProPassword <> "" Then
+            If currentProPassword <> passwd Then
                 Return Nothing
             End If
         End If
@@ -60,17 +60,17 @@ Module openPP
         FileGet(3, proInfo, , False)
         FileGet(3, picCount)
         ReDim picMan(picCount - 1)
-        ReDim imagepicfilf(picCount - 1)
+        ReDim imagePics(picCount - 1)
         Dim i As Integer
         For i = 0 To picCount - 1
             FileGet(3, picMan(i))
-            imagepicfilf(i).name = picMan(i).name
-            imagepicfilf(i).key = picMan(i).key
-            imagepicfilf(i).info = picMan(i).info
-            imagepicfilf(i).image = byteToImage(picMan(i).image)
+            imagePics(i).name = picMan(i).name
+            imagePics(i).key = picMan(i).key
+            imagePics(i).info = picMan(i).info
+            imagePics(i).image = byteToImage(picMan(i).image)
         Next
         FileClose(3)
-        Return imagepicfilf
+        Return imagePics
     End Function
 
     ''' <summary>

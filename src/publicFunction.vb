@@ -16,7 +16,7 @@ Module publicFunction
     Public Declare Function DeleteObject Lib "gdi32" (ByVal hObject As Integer) As Integer
 
 
-    Public Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByVal lpstrCommand As String, ByVal lpstrRetumString As String, ByVal uReturnLength As Integer, ByVal hwndCallback As Integer) As Integer
+    Public Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByVal lpstrCommand As String, ByVal lpstrReturnString As String, ByVal uReturnLength As Integer, ByVal hwndCallback As Integer) As Integer
 
     ''' <summary>
     ''' Builds an RTF fragment, not a whole document. Backslashes and braces are escaped before
@@ -79,16 +79,16 @@ Module publicFunction
             intArray(index * 2 + 1) = Asc(Text(index)) - EncryptKeys(0)
         Next
 
-        Dim UnitoryIntArray(intArray.Length - 1) As Integer
+        Dim reversedIntArray(intArray.Length - 1) As Integer
 
         For index = intArray.Length - 1 To 0 Step -1
-            UnitoryIntArray(intArray.Length - 1 - index) = intArray(index)
+            reversedIntArray(intArray.Length - 1 - index) = intArray(index)
         Next
 
         Dim EncryptBytes As Byte() = EncryptKeys
 
-        For index = 0 To UnitoryIntArray.Length - 1
-            EncryptBytes = BytesAddBytes(EncryptBytes, RAintToBytes_3B(UnitoryIntArray(index)))
+        For index = 0 To reversedIntArray.Length - 1
+            EncryptBytes = BytesAddBytes(EncryptBytes, RAintToBytes_3B(reversedIntArray(index)))
         Next
 
         ' The prefix counts keys plus payload (2 + 8 per character), not itself, so the last byte
@@ -120,18 +120,18 @@ Module publicFunction
         ' so this takes bytes 5 to 12, two 4-byte values.
         Dim textEncryptBytes() As Byte = getBytesPart(EncryptBytes, 5, Length + 2)
 
-        Dim textUnitoryIntArray(textEncryptBytes.Length / 4 - 1) As Integer
+        Dim textReversedIntArray(textEncryptBytes.Length / 4 - 1) As Integer
         Dim textIntArray(textEncryptBytes.Length / 4 - 1) As Integer
 
-        For index = 0 To textUnitoryIntArray.Length - 1
+        For index = 0 To textReversedIntArray.Length - 1
             Dim offset As Integer = index * 4
-            textUnitoryIntArray(index) = bytesToRAint_3B({textEncryptBytes(offset), textEncryptBytes(offset + 1), textEncryptBytes(offset + 2), textEncryptBytes(offset + 3)})
+            textReversedIntArray(index) = bytesToRAint_3B({textEncryptBytes(offset), textEncryptBytes(offset + 1), textEncryptBytes(offset + 2), textEncryptBytes(offset + 3)})
         Next
 
         ' Undoes the reversal from Encrypt, so values again alternate key-1 copy, key-0 copy for
         ' each character.
-        For index = textUnitoryIntArray.Length - 1 To 0 Step -1
-            textIntArray(textUnitoryIntArray.Length - 1 - index) = textUnitoryIntArray(index)
+        For index = textReversedIntArray.Length - 1 To 0 Step -1
+            textIntArray(textReversedIntArray.Length - 1 - index) = textReversedIntArray(index)
         Next
 
         Dim textChar(textIntArray.Length \ 2 - 1) As Char
@@ -622,19 +622,19 @@ Module publicFunction
     ''' ints must not be empty and Index must be 0 to Length - 1; a one-item array gives an empty
     ''' array.
     ''' </summary>
-    Public Function DelIntFormInts(ByVal ints As Integer(), ByVal Index As Integer) As Integer()
-        Dim newIntsLength(ints.Length - 2) As Integer
+    Public Function DelIntFromInts(ByVal ints As Integer(), ByVal Index As Integer) As Integer()
+        Dim newInts(ints.Length - 2) As Integer
         If Index = 0 Then
-            Array.Copy(ints, 1, newIntsLength, 0, newIntsLength.Length)
+            Array.Copy(ints, 1, newInts, 0, newInts.Length)
         Else
             If Index = ints.Length - 1 Then
-                Array.Copy(ints, newIntsLength, newIntsLength.Length)
+                Array.Copy(ints, newInts, newInts.Length)
             Else
-                Array.Copy(ints, 0, newIntsLength, 0, Index)
-                Array.Copy(ints, Index + 1, newIntsLength, Index, newIntsLength.Length - Index)
+                Array.Copy(ints, 0, newInts, 0, Index)
+                Array.Copy(ints, Index + 1, newInts, Index, newInts.Length - Index)
             End If
         End If
-        Return newIntsLength
+        Return newInts
     End Function
 
     Public Function intAddToints(ByVal int As Integer, ByVal ints As Integer()) As Integer()
@@ -771,7 +771,7 @@ Module publicFunction
         Return newStrs
     End Function
     ''' <summary>
-    ''' Uses the system ANSI code page and the whiteBytessToBytes layout, so this output and
+    ''' Uses the system ANSI code page and the writeBytessToBytes layout, so this output and
     ''' StrsToBytes output cannot be read by each other's reader.
     ''' </summary>
     Public Function stringsToBytes(ByVal strings As String()) As Byte()
@@ -780,7 +780,7 @@ Module publicFunction
         For index = 0 To bytess.Length - 1
             bytess(index) = System.Text.Encoding.Default.GetBytes(strings(index))
         Next
-        Return whiteBytessToBytes(bytess)
+        Return writeBytessToBytes(bytess)
     End Function
     Public Function bytesToStrings(ByVal bytes() As Byte) As String()
         Dim index As Integer
@@ -1084,15 +1084,15 @@ getTrimStr:
     ''' Two-digit padding only: {5,12,200} gives "0512200", so field widths vary.
     ''' </summary>
     Public Function bytesToByteShowStr(ByVal dataBytes As Byte()) As String
-        Dim StrArray As String
+        Dim byteStr As String
         Dim index As Integer
-        Dim gorStr As String
+        Dim goStr As String
         For index = 0 To dataBytes.Length - 1
-            StrArray = Trim(Str(dataBytes(index)))
-            If StrArray.Length = 1 Then StrArray = "0" & StrArray
-            gorStr &= StrArray
+            byteStr = Trim(Str(dataBytes(index)))
+            If byteStr.Length = 1 Then byteStr = "0" & byteStr
+            goStr &= byteStr
         Next
-        Return gorStr
+        Return goStr
     End Function
     ''' <summary>
     ''' Keeps digits, turns "-" into a space, drops the rest: "12-3x4" gives "12 34".
@@ -1227,16 +1227,16 @@ getTrimStr:
     ''' under an hour, 125 gives "02:05".
     ''' </summary>
     Public Function IntToTimeString(ByVal int As Integer, Optional ByVal hourAuto As Boolean = False) As String
+        Dim secondInt As Integer
+        Dim sstr As String
+        secondInt = int Mod 60
+        sstr = Trim(Str(secondInt))
+        If sstr.Length = 1 Then sstr = "0" & sstr
         Dim minuteInt As Integer
         Dim mstr As String
-        minuteInt = int Mod 60
+        minuteInt = int \ 60 Mod 60
         mstr = Trim(Str(minuteInt))
         If mstr.Length = 1 Then mstr = "0" & mstr
-        Dim scondInt As Integer
-        Dim sstr As String
-        scondInt = int \ 60 Mod 60
-        sstr = Trim(Str(scondInt))
-        If sstr.Length = 1 Then sstr = "0" & sstr
         Dim hourInt As Integer
         Dim hstr As String
         If int >= 3600 Then
@@ -1246,9 +1246,9 @@ getTrimStr:
         Else : hstr = "00"
         End If
         If hourInt = 0 And hourAuto Then
-            Return sstr & ":" & mstr
+            Return mstr & ":" & sstr
         Else
-            Return hstr & ":" & sstr & ":" & mstr
+            Return hstr & ":" & mstr & ":" & sstr
         End If
     End Function
 
@@ -1365,25 +1365,25 @@ getTrimStr:
     ''' square of the count.
     ''' </summary>
     Public Function OptimizeArray(ByVal arrays As Byte()()) As Byte()()
-        Dim index1, index2, intInt As Integer
+        Dim index1, index2, minIndex As Integer
         Dim getOptimizeArray(arrays.Length - 1)() As Byte
         Dim getArray() As Byte
 
-        Dim summaryArray(arrays.Length - 1) As Boolean
+        Dim taken(arrays.Length - 1) As Boolean
 
         For index1 = 0 To arrays.Length - 1
             For index2 = 0 To arrays.Length - 1
-                If summaryArray(index2) Then
+                If taken(index2) Then
                 Else
                     getArray = arrays(index2)
-                    intInt = index2
+                    minIndex = index2
                     Exit For
                 End If
             Next
 
             Dim bs() As Byte
             For index2 = 0 To arrays.Length - 1
-                If summaryArray(index2) Then
+                If taken(index2) Then
                 Else
                     bs = compBytes(getArray, arrays(index2))
                     If Not bs Is Nothing Then
@@ -1391,14 +1391,14 @@ getTrimStr:
                         ' replaced only by a strictly smaller candidate.
                         If Not compBytes(getArray, bs) Is Nothing Then
                             getArray = arrays(index2)
-                            intInt = index2
+                            minIndex = index2
                         End If
                     End If
                 End If
             Next
 
-            summaryArray(intInt) = True
-            getOptimizeArray(index1) = arrays(intInt)
+            taken(minIndex) = True
+            getOptimizeArray(index1) = arrays(minIndex)
         Next
         Return getOptimizeArray
     End Function
@@ -1436,15 +1436,15 @@ getTrimStr:
             bytes(0) = bs(removeRepeatIntArray(0))
             Return bytes
         End If
-        Dim [cint], index As Integer
+        Dim j, index As Integer
         Dim GetInt As Byte
         For index = 1 To removeRepeatIntArray.Length - 1
 Startcstep:
             ' (Length - 1) * Rnd() is rounded, so the first and last positions are each half as
             ' likely as the others.
             GetInt = (bs.Length - 1) * Rnd()
-            For [cint] = 0 To index - 1
-                If removeRepeatIntArray([cint]) = GetInt Then
+            For j = 0 To index - 1
+                If removeRepeatIntArray(j) = GetInt Then
                     GoTo Startcstep
                 End If
             Next
@@ -1470,13 +1470,13 @@ Startcstep:
             getPoints(0) = points(removeRepeatIntArray(0))
             Return getPoints
         End If
-        Dim [cint], index As Integer
+        Dim j, index As Integer
         Dim GetInt As Byte
         For index = 1 To removeRepeatIntArray.Length - 1
 Startcstep:
             GetInt = (points.Length - 1) * Rnd()
-            For [cint] = 0 To index - 1
-                If removeRepeatIntArray([cint]) = GetInt Then
+            For j = 0 To index - 1
+                If removeRepeatIntArray(j) = GetInt Then
                     GoTo Startcstep
                 End If
             Next
@@ -1741,7 +1741,7 @@ Startcstep:
     ''' Differs from bytessToBytes: 3-byte count, then per entry a 4-byte big-endian length and its
     ''' bytes. {{7,8}} gives 0,0,1, 0,0,0,2, 7,8. A Nothing entry throws.
     ''' </summary>
-    Public Function whiteBytessToBytes(ByVal bytess()() As Byte) As Byte()
+    Public Function writeBytessToBytes(ByVal bytess()() As Byte) As Byte()
         Dim memory As New IO.MemoryStream()
 
         Dim index As Integer
@@ -1769,10 +1769,10 @@ Startcstep:
 
     End Function
     ''' <summary>
-    ''' Same layout as whiteBytessToBytes written to the file; FileMode.Create overwrites an
+    ''' Same layout as writeBytessToBytes written to the file; FileMode.Create overwrites an
     ''' existing file.
     ''' </summary>
-    Public Sub whiteBytessFile(ByVal file As String, ByVal bytess()() As Byte)
+    Public Sub writeBytessFile(ByVal file As String, ByVal bytess()() As Byte)
         Dim fm As New IO.FileStream(file, IO.FileMode.Create)
         Dim index As Integer
 
@@ -1789,7 +1789,7 @@ Startcstep:
         fm.Close()
     End Sub
     ''' <summary>
-    ''' Reads the whiteBytessToBytes layout; zero-length entries come back as empty arrays.
+    ''' Reads the writeBytessToBytes layout; zero-length entries come back as empty arrays.
     ''' </summary>
     Public Function readBytess(ByVal rbs As Byte()) As Byte()()
         Dim memory As New IO.MemoryStream(rbs)
@@ -1819,7 +1819,7 @@ Startcstep:
     End Function
 
     ''' <summary>
-    ''' Reads what whiteBytessFile writes; FileMode.Open needs the file to exist.
+    ''' Reads what writeBytessFile writes; FileMode.Open needs the file to exist.
     ''' </summary>
     Public Function readBytessFile(ByVal file As String) As Byte()()
         Dim fm As New IO.FileStream(file, IO.FileMode.Open)

@@ -159,7 +159,7 @@ Module RunPublic
         AddHandler myRHandNY.RtoNerr, AddressOf myRHandNY_RtoNerr
 
         myRHandZZ = New RHandZZ
-        AddHandler myRHandZZ.RtoZerr, AddressOf myRHandNY_RtoZerr
+        AddHandler myRHandZZ.RtoZerr, AddressOf myRHandZZ_RtoZerr
 
         mySelectChar = New BLselectChar
 
@@ -401,7 +401,7 @@ Module RunPublic
 
 #End Region
 
-    Public Sub myRHandNY_RtoZerr(ByVal sender As RHandZZ, ByVal err As String)
+    Public Sub myRHandZZ_RtoZerr(ByVal sender As RHandZZ, ByVal err As String)
         MsgBox(err)
     End Sub
 

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The rules under the jobs: the character grid, the filler characters, the byte and text
-''' helpers, and the reading of the site's page.
+''' The rules that the program rests on: the character grid, the filler characters, the byte
+''' and text helpers, and the reading of the site's page.
 ''' </summary>
 Public Class RuleTests
     <Fact>
@@ -31,7 +31,7 @@ Public Class RuleTests
     Sub byteListsRoundTripWithEmptyEntries()
         Dim bytess()() As Byte = {New Byte() {1, 2}, New Byte() {}, New Byte() {0, 255, 3}}
         Assert.Equal(bytess, bytesToBytess(bytessToBytes(bytess)))
-        Assert.Equal(bytess, readBytess(whiteBytessToBytes(bytess)))
+        Assert.Equal(bytess, readBytess(writeBytessToBytes(bytess)))
     End Sub
 
     <Fact>
